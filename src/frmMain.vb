@@ -185,9 +185,9 @@ Partial Public Class frmMain
         ' Only top-level files are searched; if there are several .xml files, the last one listed
         ' wins.
         For Each f As String In Directory.GetFiles(Tempdir & "\thm")
-            Log("... Found: " & f.Substring(f.LastIndexOf("\") + 1))
+            Log("... Found: " & Path.GetFileName(f))
             If f.EndsWith(".xml") Then
-                myXMl = f.Substring(f.LastIndexOf("\") + 1)
+                myXMl = Path.GetFileName(f)
             End If
         Next
 
@@ -232,7 +232,7 @@ Partial Public Class frmMain
             ElseIf myline.ToUpper.Contains("<DESKTOP_T") And addIt = True Then
                 ' The new tag goes on its own line, indented two spaces, just before the first
                 ' line containing "<DESKTOP_T"; addIt stops any later match from adding it again.
-                Dim msg As String = newXML & vbCr & "  <Desktop_style Type=""File"" Source=""" & txtTheme.Text.Substring(txtTheme.Text.LastIndexOf("\") + 1) & """/>" & myline
+                Dim msg As String = newXML & vbCr & "  <Desktop_style Type=""File"" Source=""" & Path.GetFileName(txtFlashmenu.Text) & """/>" & myline
                 newXML = msg
 
                 Log("... Added the Flash-Menu Tag on Line " & i.ToString & "!")
@@ -248,11 +248,11 @@ Partial Public Class frmMain
 #Region "Create Tar"
         Log("Tar´ing Theme...")
         ' The rebuilt theme keeps the input theme's file name.
-        Dim MyTar2 As TarArchive = TarArchive.CreateOutputTarArchive(New FileStream(Tempdir & "\output\" & txtPathToTheme.Text & "\" & txtTheme.Text.Substring(txtTheme.Text.LastIndexOf("\") + 1), FileMode.OpenOrCreate))
+        Dim MyTar2 As TarArchive = TarArchive.CreateOutputTarArchive(New FileStream(Tempdir & "\output\" & txtPathToTheme.Text & "\" & Path.GetFileName(txtTheme.Text), FileMode.OpenOrCreate))
         For Each f2 As String In Directory.GetFiles(Tempdir & "\thm")
             Dim entry As TarEntry = TarEntry.CreateEntryFromFile(f2)
             ' The bare file name keeps the repacked theme flat, with no folders inside it.
-            entry.Name = f2.Substring(f2.LastIndexOf("\") + 1)
+            entry.Name = Path.GetFileName(f2)
 
             MyTar2.WriteEntry(entry, False)
 
@@ -260,7 +260,7 @@ Partial Public Class frmMain
         Next
         MyTar2.Close()
 
-        My.Computer.FileSystem.CopyFile(txtFlashmenu.Text, Tempdir & "\output\" & txtPathToMnu.Text & "\" & txtFlashmenu.Text.Substring(txtFlashmenu.Text.LastIndexOf("\") + 1))
+        My.Computer.FileSystem.CopyFile(txtFlashmenu.Text, Tempdir & "\output\" & txtPathToMnu.Text & "\" & Path.GetFileName(txtFlashmenu.Text))
 #End Region
 
         Log("Save dialog Shown")
