@@ -29,6 +29,9 @@ Partial Public Class frmMain
     Private Sub ShowHideLog()
         ' Height 210 marks the collapsed form, so every call toggles it. Each exit path of
         ' CreateIt calls this once more to undo the expand made at its start.
+        ' The slides set Height from the worker thread; waiting on the form's own thread first lets
+        ' Height show the last slide where that thread applies it later (as Mono does).
+        Me.Invoke(New Action(AddressOf Me.Update))
         If Me.Height = 210 Then
             lstLog.Items.Clear()
             Dim i As Int32
