@@ -28,10 +28,19 @@ Public Class frmMainTests
 
     ' Runs the program's own start on a UI thread and waits for its main form.
     Private Sub StartApp()
-        MainThread = New Thread(Sub() Global.Easy_Flashmenu.My.MyApplication.Main(New String() {}))
+        Dim failure As Exception = Nothing
+        MainThread = New Thread(Sub()
+                                    Try
+                                        Global.Easy_Flashmenu.My.MyApplication.Main(New String() {})
+                                    Catch ex As Exception
+                                        failure = ex
+                                    End Try
+                                End Sub)
         MainThread.SetApartmentState(ApartmentState.STA)
+        MainThread.IsBackground = True
         MainThread.Start()
         WaitFor(Function()
+                    If failure IsNot Nothing Then Throw New Exception("start failed", failure)
                     Form = Application.OpenForms.OfType(Of frmMain).FirstOrDefault()
                     Return Form IsNot Nothing AndAlso Form.Visible
                 End Function)
