@@ -73,6 +73,8 @@ Partial Public Class frmMain
         ' after the form closes.
         worker = New Thread(AddressOf CreateIt)
         worker.IsBackground = True
+        ' The save dialog at the end of CreateIt needs a single-threaded apartment.
+        worker.SetApartmentState(ApartmentState.STA)
         worker.Priority = ThreadPriority.Lowest
         worker.Start()
 
@@ -92,7 +94,7 @@ Partial Public Class frmMain
             Exit Sub
         End If
 
-        If txtTheme.Text.EndsWith(".thm") = False Then
+        If txtTheme.Text.ToUpper.EndsWith(".THM") = False Then
             Log("ERROR: Theme isn´t valid!")
             ShowHideLog()
             Exit Sub
@@ -105,7 +107,7 @@ Partial Public Class frmMain
             Exit Sub
         End If
 
-        If txtFlashmenu.Text.EndsWith(".swf") = False Then
+        If txtFlashmenu.Text.ToUpper.EndsWith(".SWF") = False Then
             Log("ERROR: Flashmenu isn´t valid")
             ShowHideLog()
             Exit Sub
@@ -115,7 +117,10 @@ Partial Public Class frmMain
         If Directory.Exists(Tempdir) = True Then
             Log("... Temp directory exists!")
             ' Clears earlier runs, so old files cannot end up in the tar or the zip.
-            Directory.Delete(Tempdir, True)
+            Try
+                Directory.Delete(Tempdir, True)
+            Catch
+            End Try
 
             If Directory.Exists(Tempdir) = True Then
                 Log("ERROR: Can´t delete temp directory!")
@@ -171,14 +176,16 @@ Partial Public Class frmMain
 #Region "Exctract Theme"
         Log("Extracting Theme...")
 
-        ' Extraction errors are swallowed here; a failed extract shows up below as "no XML file
-        ' found".
         Try
-            Dim myStream As System.IO.Stream = New FileStream(txtTheme.Text, FileMode.Open)
-            Dim myTar As TarArchive = TarArchive.CreateInputTarArchive(myStream)
-            myTar.ExtractContents(Tempdir & "\thm")
-            myTar.Close()
+            Using myStream As System.IO.Stream = New FileStream(txtTheme.Text, FileMode.Open, FileAccess.Read)
+                Dim myTar As TarArchive = TarArchive.CreateInputTarArchive(myStream)
+                myTar.ExtractContents(Tempdir & "\thm")
+                myTar.Close()
+            End Using
         Catch
+            Log("ERROR: Theme is corrupt! Can´t extract it!")
+            ShowHideLog()
+            Exit Sub
         End Try
 #End Region
 

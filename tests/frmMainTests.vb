@@ -146,6 +146,8 @@ Public Class frmMainTests
         Dim thm As String = MakeTheme("my.thm", ThemeXml)
         Dim swf As String = MakeFile("menu.swf", "FWS")
         Dim zip As String = Path.Combine(Work, "out.zip")
+        Dim apartment As ApartmentState = ApartmentState.Unknown
+        AddHandler Form.dlgSavezip.FileOk, Sub() apartment = Thread.CurrentThread.GetApartmentState()
         OnForm(Sub()
                    Form.txtTheme.Text = thm
                    Form.txtFlashmenu.Text = swf
@@ -164,6 +166,7 @@ Public Class frmMainTests
         Assert.Equal(logged, File.ReadAllLines(LogFile))
         Assert.Equal("Done", LogLines().Last())
         Assert.Equal("... The Zip is written!", LogLines()(logged.Length))
+        Assert.Equal(ApartmentState.STA, apartment) ' as Windows' file dialogs need
 
         Dim unzipped As String = Path.Combine(Work, "unzipped")
         Call New FastZip().ExtractZip(zip, unzipped, "")
@@ -205,12 +208,15 @@ Public Class frmMainTests
         StartApp()
         Dim good As String = MakeTheme("good.thm", ThemeXml)
         Dim swf As String = MakeFile("menu.swf", "FWS")
+        Dim empty As String = Path.Combine(Work, "empty.thm")
+        TarArchive.CreateOutputTarArchive(File.Create(empty)).Close()
         Dim cases As String()() = {
             New String() {"", "", "ERROR: Can´t find the Theme!"},
             New String() {MakeFile("theme.tar", "x"), "", "ERROR: Theme isn´t valid!"},
             New String() {good, "", "ERROR: Can´t find the Flashmenu!"},
             New String() {good, MakeFile("menu.txt", "FWS"), "ERROR: Flashmenu isn´t valid"},
-            New String() {MakeFile("notar.thm", "no tar here"), swf, "ERROR: Theme is corrupt! Can´t find any XML File!"},
+            New String() {MakeFile("notar.thm", "no tar here"), swf, "ERROR: Theme is corrupt! Can´t extract it!"},
+            New String() {empty, swf, "ERROR: Theme is corrupt! Can´t find any XML File!"},
             New String() {MakeTheme("noroot.thm", "<theme/>"), swf, "ERROR: Theme.xml is corrupt! Can´t find ""<sony_ericsson_theme"""}}
 
         For Each c As String() In cases
