@@ -20,7 +20,7 @@ Partial Public Class frmMain
     'It can be modified using the Windows Form Designer.  
     'Do not modify it using the code editor.
     <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
-        Me.Button4 = New System.Windows.Forms.Button
+        Me.cmdClose = New System.Windows.Forms.Button
         Me.Label4 = New System.Windows.Forms.Label
         Me.txtPathToTheme = New System.Windows.Forms.TextBox
         Me.cmdCreate = New System.Windows.Forms.Button
@@ -39,14 +39,14 @@ Partial Public Class frmMain
         Me.dlgSavezip = New System.Windows.Forms.SaveFileDialog
         Me.SuspendLayout()
         '
-        'Button4
+        'cmdClose
         '
-        Me.Button4.Location = New System.Drawing.Point(333, 153)
-        Me.Button4.Name = "Button4"
-        Me.Button4.Size = New System.Drawing.Size(75, 23)
-        Me.Button4.TabIndex = 24
-        Me.Button4.Text = "Close"
-        Me.Button4.UseVisualStyleBackColor = True
+        Me.cmdClose.Location = New System.Drawing.Point(333, 153)
+        Me.cmdClose.Name = "cmdClose"
+        Me.cmdClose.Size = New System.Drawing.Size(75, 23)
+        Me.cmdClose.TabIndex = 24
+        Me.cmdClose.Text = "Close"
+        Me.cmdClose.UseVisualStyleBackColor = True
         '
         'Label4
         '
@@ -184,7 +184,7 @@ Partial Public Class frmMain
         Me.ClientSize = New System.Drawing.Size(420, 183)
         Me.Controls.Add(Me.Label5)
         Me.Controls.Add(Me.lstLog)
-        Me.Controls.Add(Me.Button4)
+        Me.Controls.Add(Me.cmdClose)
         Me.Controls.Add(Me.Label4)
         Me.Controls.Add(Me.txtPathToTheme)
         Me.Controls.Add(Me.cmdCreate)
@@ -202,7 +202,7 @@ Partial Public Class frmMain
         Me.PerformLayout()
 
     End Sub
-    Friend WithEvents Button4 As System.Windows.Forms.Button
+    Friend WithEvents cmdClose As System.Windows.Forms.Button
     Friend WithEvents Label4 As System.Windows.Forms.Label
     Friend WithEvents txtPathToTheme As System.Windows.Forms.TextBox
     Friend WithEvents cmdCreate As System.Windows.Forms.Button

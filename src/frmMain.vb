@@ -190,32 +190,32 @@ Partial Public Class frmMain
 #End Region
 
 #Region "Insert RAW-Tag and look it up"
-        Dim myXMl As String = ""
+        Dim myXML As String = ""
 
         ' Only top-level files are searched; if there are several .xml files, the last one listed
         ' wins.
         For Each f As String In Directory.GetFiles(Tempdir & "\thm")
             Log("... Found: " & Path.GetFileName(f))
             If f.EndsWith(".xml") Then
-                myXMl = Path.GetFileName(f)
+                myXML = Path.GetFileName(f)
             End If
         Next
 
-        If myXMl = "" Then
+        If myXML = "" Then
             Log("ERROR: Theme is corrupt! Can´t find any XML File!")
             ShowHideLog()
             Exit Sub
         End If
 
-        Log("Found XML File: " & myXMl)
+        Log("Found XML File: " & myXML)
 
-        Dim sr As New StreamReader(Tempdir & "\thm\" & myXMl)
+        Dim sr As New StreamReader(Tempdir & "\thm\" & myXML)
         Dim rawstring As String = sr.ReadToEnd
         sr.Close()
 
         ' Upper-casing makes the root-tag check case-insensitive.
         If rawstring.ToUpper.Contains("<SONY_ERICSSON_THEME") = False Then
-            Log("ERROR: " & myXMl & " is corrupt! Can´t find ""<sony_ericsson_theme""")
+            Log("ERROR: " & myXML & " is corrupt! Can´t find ""<sony_ericsson_theme""")
             ShowHideLog()
             Exit Sub
         End If
@@ -225,7 +225,7 @@ Partial Public Class frmMain
         Dim addIt As Boolean = True
         Dim newXML As String = ""
 
-        For Each myline As String In File.ReadAllLines(Tempdir & "\thm\" & myXMl)
+        For Each myline As String In File.ReadAllLines(Tempdir & "\thm\" & myXML)
             ' ReadAllLines strips line breaks, so a CR is put back in front of every line before
             ' joining; the rebuilt file therefore starts with a CR.
             myline = vbCr & myline
@@ -252,7 +252,7 @@ Partial Public Class frmMain
                 newXML &= myline
             End If
         Next
-        File.WriteAllText(Tempdir & "\thm\" & myXMl, newXML)
+        File.WriteAllText(Tempdir & "\thm\" & myXML, newXML)
 #End Region
 
 #Region "Create Tar"
@@ -306,7 +306,7 @@ Partial Public Class frmMain
 #End Region
 
 #Region "Close"
-    Private Sub Button4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button4.Click
+    Private Sub cmdClose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdClose.Click
         Me.Close()
     End Sub
 

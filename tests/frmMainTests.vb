@@ -234,7 +234,7 @@ Public Class frmMainTests
     <Fact>
     Public Sub Close_EndsTheProgram()
         StartApp()
-        OnForm(Sub() Form.Button4.PerformClick())
+        OnForm(Sub() Form.cmdClose.PerformClick())
         Assert.True(MainThread.Join(10000))
         Assert.True(Form.IsDisposed)
     End Sub
