@@ -242,8 +242,7 @@ Partial Public Class frmMain
             ElseIf myline.ToUpper.Contains("<DESKTOP_T") And addIt = True Then
                 ' The new tag goes on its own line, indented two spaces, just before the first
                 ' line containing "<DESKTOP_T"; addIt stops any later match from adding it again.
-                Dim msg As String = newXML & vbCr & "  <Desktop_style Type=""File"" Source=""" & Path.GetFileName(txtFlashmenu.Text) & """/>" & myline
-                newXML = msg
+                newXML &= vbCr & "  <Desktop_style Type=""File"" Source=""" & Path.GetFileName(txtFlashmenu.Text) & """/>" & myline
 
                 Log("... Added the Flash-Menu Tag on Line " & i.ToString & "!")
 
